@@ -1,0 +1,115 @@
+Imports Jalmetro.UI.Controls.ExpandoListBox
+
+Public Class ExpandoListBoxTests
+    Implements IDisposable
+
+    Private ReadOnly List As New TestList()
+
+    Private Sub AddRows(ByVal ParamArray values() As String)
+        For Each value As String In values
+            List.Items.Add(value)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ShowsOneRowPerValueAndSelectsByValue()
+        Dim b As New Object()
+        List.Items.Add("a")
+        List.Items.Add(b)
+        List.Items.Add("c")
+        Assert.Equal({"a", b, "c"}, List.Rows())
+
+        List.SelectedValue = b
+        Assert.Equal(1, List.SelectedIndex)
+        Assert.Same(List.Items(1), List.SelectedItem)
+        Assert.Same(b, List.SelectedValue)
+        ' Matched by reference: an equal string that is another object selects nothing.
+        List.SelectedValue = New String("c"c, 1)
+        Assert.Equal(1, List.SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub ToggleClickFoldsTheGroupWithoutSelectingIt()
+        Dim group As ExpandoListItem = List.Items.Add("P")
+        group.AddChild("p1")
+        group.AddChild("p2")
+        AddRows("x")
+        Assert.Equal(ExpandoListItemType.Parent, group.Type)
+        Assert.Equal(ExpandoListItemType.Child, List.Items(1).Type)
+        Assert.Equal({"P", "p1", "p2", "x"}, List.Rows())
+        List.SelectedIndex = 2
+
+        List.ClickRow(0, 5, 5)
+        Assert.False(group.ChildrenVisible)
+        Assert.False(List.Items(1).Visible Or List.Items(2).Visible)
+        Assert.Equal(2, List.SelectedIndex)
+        List.ClickRow(0, 5, 5)
+        Assert.True(List.Items(1).Visible And List.Items(2).Visible)
+
+        ' On the toggle of a row that is no Parent, or elsewhere on the row, a click selects.
+        List.ClickRow(3, 5, 5)
+        Assert.Equal(3, List.SelectedIndex)
+        Assert.True(List.Items(3).ChildrenVisible)
+        List.ClickRow(0, 40, 5)
+        Assert.Equal(0, List.SelectedIndex)
+
+        group.RemoveChild("p1")
+        Assert.Equal({"P", "p2", "x"}, List.Rows())
+    End Sub
+
+    <Fact>
+    Public Sub MouseUpAndDoubleClickReportTheRow()
+        AddRows("a", "b", "c")
+        Dim seen As New List(Of MouseEventArgs)
+        AddHandler List.ItemMouseUp, Sub(sender, e) seen.Add(e)
+        AddHandler List.ItemDoubleClick, Sub(sender, e) seen.Add(e)
+
+        List.ClickRow(1, 40, 5)
+        List.DoubleClickRow()
+        Assert.Equal(2, seen.Count)
+        For Each e As MouseEventArgs In seen
+            Assert.Same(List.Items(1), e.Item)
+            Assert.Equal(1, e.ItemIndex)
+            Assert.Equal(List.GetItemRectangle(1), e.ItemRectangle)
+            Assert.Equal(MouseButtons.Left, e.Button)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub EditsShowInTheRowsAndKeepTheSelectedRow()
+        AddRows("a", "b", "c", "d", "e")
+        List.SelectedValue = "c"
+        List.Items.Remove("a")
+        Assert.Equal("c", List.SelectedValue)
+        List.Items.RemoveAt(3)
+        List.Items.Remove(List.Items(2))
+        List.Items.Insert(0, New ExpandoListItem("x"))
+        List.Items(1) = New ExpandoListItem("y")
+        Assert.Equal({"x", "y", "c"}, List.Rows())
+        Assert.Same(List.Items(2), List.Items("c"))
+    End Sub
+
+    <Fact>
+    Public Sub ListRules()
+        ' Remove(value) takes the first row holding that value.
+        Dim first As ExpandoListItem = List.Items.Add("v")
+        Dim second As ExpandoListItem = List.Items.Add("v")
+        List.Items.Remove("v")
+        Assert.Equal({second}, List.Items)
+
+        ' However often Type is set to Parent, one change away leaves no handler: the group
+        ' keeps a child that is then removed from the list.
+        second.AddChild("c")
+        Dim child As ExpandoListItem = List.Items(1)
+        second.Type = ExpandoListItemType.Parent
+        second.Type = ExpandoListItemType.Parent
+        second.Type = ExpandoListItemType.None
+        List.Items.Remove(child)
+        second.ChildrenVisible = False
+        Assert.False(child.Visible)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        List.Dispose()
+    End Sub
+End Class
