@@ -90,6 +90,77 @@ Public Class ExpandoListBoxTests
     End Sub
 
     <Fact>
+    Public Sub ToggleClickRaisesNoItemMouseUp()
+        AddRows("a")
+        List.Items.Add("P").AddChild("p1")
+        Dim rows As New List(Of Integer)
+        AddHandler List.ItemMouseUp, Sub(sender, e) rows.Add(e.ItemIndex)
+        List.ClickRow(1, 5, 5)
+        ' The same spot on a row that is no Parent is no toggle.
+        List.ClickRow(0, 5, 5)
+        Assert.Equal({0}, rows)
+    End Sub
+
+    <Fact>
+    Public Sub ClearEmptiesTheRowsAndReportsEachItem()
+        AddRows("a", "b", "c")
+        List.SelectedIndex = 2
+        Dim removed As New List(Of Object)
+        AddHandler List.Items.ItemRemoved, Sub(sender, e) removed.Add(e.Item.Value)
+        List.Items.Clear()
+        Assert.Empty(List.Rows())
+        Assert.Equal({"a", "b", "c"}, removed)
+        Assert.Equal(-1, List.SelectedIndex)
+    End Sub
+
+    <Fact>
+    Public Sub ItemsByValueFindTheRowWhereItIsNow()
+        AddRows("a", "b", "c", "d", "e", "f")
+        List.Items.Remove("b")
+        List.Items.Remove("c")
+        Assert.Equal("f", List.Items("f").Value)
+        Assert.Equal(3, List.Items.IndexOf("f"))
+        Assert.Equal(-1, List.Items.IndexOf("zzz"))
+    End Sub
+
+    <Fact>
+    Public Sub RemovingRowsKeepsTheSelectedRow()
+        AddRows("a", "b", "c", "d", "e", "f")
+        List.SelectedValue = "e"
+        List.Items.Remove("a")
+        List.Items.Remove("d")
+        Assert.Equal("e", List.SelectedValue)
+        ' When the selected row goes, the next row takes its place, or the one above when it was the last.
+        List.Items.Remove("e")
+        Assert.Equal("f", List.SelectedValue)
+        List.Items.RemoveAt(2)
+        Assert.Equal("c", List.SelectedValue)
+
+        ' A child row counts where it stands in the list: b c P p1 p2 y.
+        Dim group As ExpandoListItem = List.Items.Add("P")
+        group.AddChild("p1")
+        group.AddChild("p2")
+        AddRows("y")
+        List.SelectedItem = group
+        group.RemoveChild("p1")
+        Assert.Same(group, List.SelectedItem)
+    End Sub
+
+    <Fact>
+    Public Sub InsertedAndSetItemsTakeChildren()
+        AddRows("a", "b")
+        Dim x As New ExpandoListItem("x"), y As New ExpandoListItem("y"), z As New ExpandoListItem("z")
+        List.Items.Insert(0, x)
+        List.Items(1) = y
+        List.Items("b") = z
+        For Each item As ExpandoListItem In {x, y, z}
+            item.AddChild(item.Value & "1")
+        Next
+        Assert.Equal({"x", "y", "z", "x1", "y1", "z1"}, List.Rows())
+        Assert.Equal({0, 1, 2}, {x.Index, y.Index, z.Index})
+    End Sub
+
+    <Fact>
     Public Sub ListRules()
         ' Remove(value) takes the first row holding that value.
         Dim first As ExpandoListItem = List.Items.Add("v")

@@ -88,15 +88,20 @@ Namespace Controls
 
             BeginUpdate()
             ' Keeps the same row selected after a removal by moving any selection below the
-            ' removed row up by one, using the removed item's stored Index. Example: removing
-            ' index 2 while index 5 is selected selects 4. A selection at 1 or 2 is left alone.
-            Dim nextIndex As Integer = e.Item.Index + 1
+            ' removed row up by one, using the position the row had. Example: removing index 2
+            ' while index 5 is selected selects 4. When the selected row itself goes, the row
+            ' that takes its place is selected, or the one above when it was the last.
             Dim currindex As Integer = SelectedIndex
-            If currindex >= nextIndex Then
-                SelectedIndex = currindex - 1
+            If currindex > e.Index Then
+                currindex -= 1
             End If
+            currindex = Math.Min(currindex, _Items.Count - 1)
+            ' The base list keeps a position in _Items and selects it again on rebinding; the
+            ' refresh brings it within the shorter list first.
+            If DataManager IsNot Nothing Then DataManager.Refresh()
             MyBase.DataSource = Nothing
             MyBase.DataSource = _Items
+            SelectedIndex = currindex
             EndUpdate()
         End Sub
         Protected Function ItemFromPoint() As ExpandoListItem
@@ -132,12 +137,14 @@ Namespace Controls
             ' Uses the cursor position at the time of handling rather than e.Location, and the
             ' item event receives this point.
             Dim point As Point = PointToClient(Control.MousePosition)
+            Dim index As Integer = ItemIndexFromPoint(point)
+            Dim toggleRect As Rectangle = _ToggleRectangle
+            If index >= 0 Then toggleRect.Offset(GetItemRectangle(index).Location)
 
-            ' Tested against ToggleRectangle as stored, in client coordinates, without the row
-            ' offset applied in WndProc. A hit skips both ItemMouseUp and MyBase.OnMouseUp.
-            If _ToggleRectangle.Contains(point) Then
+            ' Tested as in WndProc: ToggleRectangle offset to the row under the pointer, and on
+            ' a Parent row only. A hit skips both ItemMouseUp and MyBase.OnMouseUp.
+            If index >= 0 AndAlso toggleRect.Contains(point) AndAlso Items(index).Type = ExpandoListItemType.Parent Then
             Else
-                Dim index As Integer = ItemIndexFromPoint(point)
                 If index >= 0 Then
                     Dim rect As Rectangle = GetItemRectangle(index)
                     OnItemMouseUp(New MouseEventArgs(point, rect, index, Items(index), e.Button))
@@ -428,27 +435,27 @@ Namespace Controls
                 Return MyBase.IndexOf(item)
             End Function
             ''' <summary>
-            ''' Returns the item's stored Index, not its current position. When nothing matches, the
-            ''' function ends without Return and yields 0.
+            ''' Returns the current position of the first item holding the value, or -1 when nothing
+            ''' matches.
             ''' </summary>
             Public Shadows Function IndexOf(ByVal itemValue As Object) As Integer
                 For Each i As ExpandoListItem In Me
                     If i.Value Is itemValue Then
-                        Return i.Index
+                        Return IndexOf(i)
                     End If
                 Next
+                Return -1
             End Function
-            ''' <summary>
-            ''' Unlike Add, this leaves the item's Index and ParentList as they were.
-            ''' </summary>
             Public Shadows Sub Insert(ByVal index As Integer, ByVal item As ExpandoListItem)
                 MyBase.Insert(index, item)
+                item.Index = index
+                item.ParentList = Me
                 OnItemAdded(item)
             End Sub
             Public Shadows Sub RemoveAt(ByVal index As Integer)
                 Dim removedItem As ExpandoListItem = Me(index)
                 MyBase.RemoveAt(index)
-                OnItemRemoved(removedItem)
+                OnItemRemoved(removedItem, index)
             End Sub
             Default Public Shadows Property Item(ByVal index As Integer) As ExpandoListItem
                 Get
@@ -457,6 +464,8 @@ Namespace Controls
                 Set(ByVal Value As ExpandoListItem)
                     Dim previousItem As ExpandoListItem = MyBase.Item(index)
                     MyBase.Item(index) = Value
+                    Value.Index = index
+                    Value.ParentList = Me
                     OnItemChanged(previousItem, Value)
                 End Set
             End Property
@@ -465,9 +474,7 @@ Namespace Controls
                     Return MyBase.Item(IndexOf(itemValue))
                 End Get
                 Set(ByVal Value As ExpandoListItem)
-                    Dim previousItem As ExpandoListItem = MyBase.Item(IndexOf(itemValue))
-                    MyBase.Item(IndexOf(itemValue)) = Value
-                    OnItemChanged(previousItem, Value)
+                    Item(IndexOf(itemValue)) = Value
                 End Set
             End Property
             Public Shadows Function Add(ByVal value As Object) As ExpandoListItem
@@ -484,12 +491,13 @@ Namespace Controls
                 OnItemAdded(item)
             End Sub
             Public Shadows Sub Clear()
-                For Each item As ExpandoListItem In Me
-                    ' ItemRemoved fires for each item while the list still holds all of them,
-                    ' before the base Clear runs.
-                    OnItemRemoved(item)
-                Next
+                Dim removedItems As New List(Of ExpandoListItem)(Me)
                 MyBase.Clear()
+                ' ItemRemoved fires for each item once the list is empty, with the position the
+                ' item had.
+                For index As Integer = 0 To removedItems.Count - 1
+                    OnItemRemoved(removedItems(index), index)
+                Next
             End Sub
             Public Shadows Function Contains(ByVal item As ExpandoListItem) As Boolean
                 Return MyBase.Contains(item)
@@ -511,9 +519,10 @@ Namespace Controls
             End Function
             Public Shadows Function Remove(ByVal item As ExpandoListItem) As Boolean
                 ' ItemRemoved is raised only when the item was actually in the list.
+                Dim index As Integer = MyBase.IndexOf(item)
                 Dim result As Boolean = MyBase.Remove(item)
                 If result Then
-                    OnItemRemoved(item)
+                    OnItemRemoved(item, index)
                 End If
                 Return result
             End Function
@@ -527,9 +536,9 @@ Namespace Controls
                     RaiseEvent ItemChanged(Me, New ItemChangedEventArgs(previousItem, newItem))
                 End If
             End Sub
-            Protected Sub OnItemRemoved(ByVal item As ExpandoListItem)
+            Protected Sub OnItemRemoved(ByVal item As ExpandoListItem, ByVal index As Integer)
                 If Not ItemRemovedEvent Is Nothing Then
-                    RaiseEvent ItemRemoved(Me, New ItemRemovedEventArgs(item))
+                    RaiseEvent ItemRemoved(Me, New ItemRemovedEventArgs(item, index))
                 End If
             End Sub
             Public Delegate Sub ItemAddedEventHandler(ByVal sender As ExpandoItemList, ByVal e As ItemAddedEventArgs)
@@ -570,12 +579,20 @@ Namespace Controls
             Public Class ItemRemovedEventArgs
                 Inherits EventArgs
                 Protected _Item As ExpandoListItem
-                Public Sub New(ByVal item As ExpandoListItem)
+                Protected _Index As Integer
+                Public Sub New(ByVal item As ExpandoListItem, ByVal index As Integer)
                     _Item = item
+                    _Index = index
                 End Sub
                 Public ReadOnly Property Item() As ExpandoListItem
                     Get
                         Return _Item
+                    End Get
+                End Property
+                ''' <summary>The position the item had in the list when it was removed.</summary>
+                Public ReadOnly Property Index() As Integer
+                    Get
+                        Return _Index
                     End Get
                 End Property
             End Class 'ItemRemovedEventArgs
