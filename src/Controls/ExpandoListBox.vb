@@ -138,15 +138,16 @@ Namespace Controls
             ' item event receives this point.
             Dim point As Point = PointToClient(Control.MousePosition)
             Dim index As Integer = ItemIndexFromPoint(point)
+            Dim rect As Rectangle
+            If index >= 0 Then rect = GetItemRectangle(index)
             Dim toggleRect As Rectangle = _ToggleRectangle
-            If index >= 0 Then toggleRect.Offset(GetItemRectangle(index).Location)
+            toggleRect.Offset(rect.X, rect.Y)
 
             ' Tested as in WndProc: ToggleRectangle offset to the row under the pointer, and on
             ' a Parent row only. A hit skips both ItemMouseUp and MyBase.OnMouseUp.
             If index >= 0 AndAlso toggleRect.Contains(point) AndAlso Items(index).Type = ExpandoListItemType.Parent Then
             Else
                 If index >= 0 Then
-                    Dim rect As Rectangle = GetItemRectangle(index)
                     OnItemMouseUp(New MouseEventArgs(point, rect, index, Items(index), e.Button))
                 End If
                 MyBase.OnMouseUp(e)
