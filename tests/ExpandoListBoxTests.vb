@@ -55,6 +55,9 @@ Public Class ExpandoListBoxTests
 
         group.RemoveChild("p1")
         Assert.Equal({"P", "p2", "x"}, List.Rows())
+        ' A child row belongs to the list, so its own children show in it too.
+        List.Items(1).AddChild("p21")
+        Assert.Equal({"P", "p2", "x", "p21"}, List.Rows())
     End Sub
 
     <Fact>

@@ -319,12 +319,11 @@ Namespace Controls
                 If _Type <> ExpandoListBox.ExpandoListItemType.Parent Then
                     Type = ExpandoListBox.ExpandoListItemType.Parent
                 End If
-                ' The child is appended at the end of the parent list, not directly under this
-                ' item.
-                _ParentList.Add(child)
-                ' The child is added to _Children second, so its ParentList and Index end up
-                ' referring to _Children.
+                ' The child is added to _Children first, so its ParentList and Index end up
+                ' referring to the parent list, where it is appended at the end, not directly
+                ' under this item.
                 _Children.Add(child)
+                _ParentList.Add(child)
             End Sub
             Public Sub RemoveChild(ByVal value As Object)
                 ' Return right after removing. The parent's ItemRemoved handler drops the child
