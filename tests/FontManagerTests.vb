@@ -24,14 +24,13 @@ Public Class FontManagerTests
         Dim serif As Font = FontManager.GetFont("DejaVu Serif", 9, FontStyle.Bold, GraphicsUnit.Pixel)
         check(serif, "DejaVu Serif", 9, FontStyle.Bold, GraphicsUnit.Pixel)
         Assert.Equal("DejaVu Serif", serif.Name)
-        ' The shorter overloads fill in Segoe UI, the base font's family and style, Regular and points.
+        ' The shorter overloads fill in Segoe UI, the base font's family, style and unit, Regular and points.
         check(FontManager.GetFont(serif, 12), "DejaVu Serif", 12, FontStyle.Bold, GraphicsUnit.Point)
-        check(FontManager.GetFont(serif, FontStyle.Italic), "DejaVu Serif", 9, FontStyle.Italic, GraphicsUnit.Point)
+        check(FontManager.GetFont(serif, FontStyle.Italic), "DejaVu Serif", 9, FontStyle.Italic, GraphicsUnit.Pixel)
         check(FontManager.GetFont("DejaVu Serif", 11), "DejaVu Serif", 11, FontStyle.Regular, GraphicsUnit.Point)
         check(FontManager.GetFont(10, FontStyle.Bold), "Segoe UI", 10, FontStyle.Bold, GraphicsUnit.Point)
         check(FontManager.GetFont(serif.FontFamily, 8), "DejaVu Serif", 8, FontStyle.Regular, GraphicsUnit.Point)
         check(FontManager.GetFont(serif.FontFamily, 8, FontStyle.Italic), "DejaVu Serif", 8, FontStyle.Italic, GraphicsUnit.Point)
-        ' The size is copied as a number: 9 px becomes 9 pt.
-        check(FontManager.SegoeUIIfyFont(serif), "Segoe UI", 9, FontStyle.Bold, GraphicsUnit.Point)
+        check(FontManager.SegoeUIIfyFont(serif), "Segoe UI", 9, FontStyle.Bold, GraphicsUnit.Pixel)
     End Sub
 End Class

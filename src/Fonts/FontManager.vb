@@ -81,9 +81,8 @@ Namespace Fonts
         ''' Accepts a font, returns a SegoeUIfied similat font.
         ''' </summary>
         Public Shared Function SegoeUIIfyFont(ByVal font As D.Font) As D.Font
-            ' The unit is always points and the size is copied as a number, so a 12-pixel font
-            ' becomes 12 pt.
-            Return GetFont("Segoe UI", font.Size, font.Style, D.GraphicsUnit.Point)
+            ' The size is kept in the font's own unit, so a 12-pixel font stays 12 px.
+            Return GetFont("Segoe UI", font.Size, font.Style, font.Unit)
         End Function
 
         ' GetFont calls with 'preset' font and no need to pass in a family.
@@ -92,7 +91,7 @@ Namespace Fonts
         End Function
 
         Public Shared Function GetFont(ByVal base As D.Font, ByVal style As D.FontStyle) As D.Font
-            Return GetFont(base.Name, base.Size, style, D.GraphicsUnit.Point)
+            Return GetFont(base.Name, base.Size, style, base.Unit)
         End Function
 
         ' Same as other calls but with family name specified
