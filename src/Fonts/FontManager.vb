@@ -31,24 +31,19 @@ Namespace Fonts
                 Return Nothing
             End If
            
-            Dim bump As String = "segoeui.ttf"
-            Dim bumpbold As String = "segoeuib.ttf"
-            Dim bumpitalic As String = "segoeuii.ttf"
-            Dim bumpbi As String = "segoeuiz.ttf"
-
             ' Paths are built from the executable folder, not the working directory.
-            bump = Path.Combine(CurrentFolder, "Fonts\segoeui.ttf")
-            bumpbold = Path.Combine(CurrentFolder, "Fonts\segoeuib.ttf")
-            bumpitalic = Path.Combine(CurrentFolder, "Fonts\segoeuii.ttf")
-            bumpbi = Path.Combine(CurrentFolder, "Fonts\segoeuiz.ttf")
+            Dim regularFile As String = Path.Combine(CurrentFolder, "Fonts\segoeui.ttf")
+            Dim boldFile As String = Path.Combine(CurrentFolder, "Fonts\segoeuib.ttf")
+            Dim italicFile As String = Path.Combine(CurrentFolder, "Fonts\segoeuii.ttf")
+            Dim boldItalicFile As String = Path.Combine(CurrentFolder, "Fonts\segoeuiz.ttf")
 
             _PrivateCollection = New PrivateFontCollection()
             ' Missing files are skipped, so the collection may be empty and lookups then fall back
             ' to installed fonts.
-            If File.Exists(bump) Then _PrivateCollection.AddFontFile(bump)
-            If File.Exists(bumpbold) Then _PrivateCollection.AddFontFile(bumpbold)
-            If File.Exists(bumpitalic) Then _PrivateCollection.AddFontFile(bumpitalic)
-            If File.Exists(bumpbi) Then _PrivateCollection.AddFontFile(bumpbi)
+            If File.Exists(regularFile) Then _PrivateCollection.AddFontFile(regularFile)
+            If File.Exists(boldFile) Then _PrivateCollection.AddFontFile(boldFile)
+            If File.Exists(italicFile) Then _PrivateCollection.AddFontFile(italicFile)
+            If File.Exists(boldItalicFile) Then _PrivateCollection.AddFontFile(boldItalicFile)
             Return _PrivateCollection
         End Function
 
