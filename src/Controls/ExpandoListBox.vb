@@ -295,7 +295,7 @@ Namespace Controls
         End Class 'MouseEventArgs
         Public Class ExpandoListItem
             Private _ParentList As ExpandoItemList
-            Private _Item As Object
+            Private _Value As Object
             Private _Index As Integer
             Private _Type As ExpandoListItemType
             Private _Parent As ExpandoListItem
@@ -304,7 +304,7 @@ Namespace Controls
             Private _Visible As Boolean = True
 
             Public Sub New(ByVal value As Object)
-                _Item = value
+                _Value = value
             End Sub
             Public Sub AddChild(ByVal value As Object)
                 Dim child As New ExpandoListItem(value)
@@ -350,10 +350,10 @@ Namespace Controls
             End Property
             Public Property Value() As Object
                 Get
-                    Return _Item
+                    Return _Value
                 End Get
                 Set(ByVal value As Object)
-                    _Item = value
+                    _Value = value
                 End Set
             End Property
             Public Property Index() As Integer
