@@ -308,10 +308,6 @@ Namespace Controls
             End Sub
             Public Sub AddChild(ByVal value As Object)
                 Dim child As New ExpandoListItem(value)
-                Dim nextIndex As Integer = _Index + 1
-                If _Children.Count > 0 Then
-                    nextIndex = _Children.Item(_Children.Count - 1).Index + 1
-                End If
                 child.Parent = Me
                 child.Type = ExpandoListBox.ExpandoListItemType.Child
                 ' Becoming Parent subscribes to _ParentList.ItemRemoved, so this item must already
